@@ -1,10 +1,11 @@
 /* A plain stand-in for Windows' avicap32.dll and user32, so that UsingWebcam runs under Mono
  * on a machine with no Windows DLLs and no webcam. Mono loads it for Lib "avicap32.dll" as
- * libavicap32.so, found on LD_LIBRARY_PATH.
+ * libavicap32.so and for Lib "user32" as libuser32.so, a link to the same file, found on
+ * LD_LIBRARY_PATH; so both share one table of capture windows.
  *
  * Its capture drivers are named by the user in AVICAP32_DRIVERS, separated by ';'
  * (for example "USB Camera;Laptop Camera"); unset or empty means no camera.
- * Each call that it takes is told in one line on standard error. */
+ * It shows no video: each call that it takes is told in one line on standard error. */
 #include <stdio.h>
 #include <stdlib.h>
 #include <string.h>
@@ -42,5 +43,121 @@ int capGetDriverDescriptionA(short index, char *name, int cbName, char *ver, int
     if (cbVer > 0)
         snprintf(ver, cbVer, "stand-in 1.0");
     fprintf(stderr, "avicap32: capGetDriverDescriptionA(%d): \"%s\"\n", index, name);
+    return 1;
+}
+
+#define WM_CAP_START 0x400
+#define WM_CAP_DRIVER_CONNECT (WM_CAP_START + 10)
+#define WM_CAP_DRIVER_DISCONNECT (WM_CAP_START + 11)
+#define WM_CAP_SET_PREVIEW (WM_CAP_START + 50)
+#define WM_CAP_SET_PREVIEWRATE (WM_CAP_START + 52)
+#define WM_CAP_SET_SCALE (WM_CAP_START + 53)
+#define MAX_WINDOWS 64
+
+/* A capture window; hwnd 0 marks a free place. */
+struct capture_window {
+    int hwnd, parent, width, height;
+    int driver; /* the connected driver's index, or -1 */
+};
+
+static struct capture_window windows[MAX_WINDOWS];
+static int last_hwnd;
+
+/* The window with that handle; with 0, a free place. */
+static struct capture_window *find_window(int hwnd)
+{
+    int i;
+
+    for (i = 0; i < MAX_WINDOWS; i++)
+        if (windows[i].hwnd == hwnd)
+            return &windows[i];
+    return NULL;
+}
+
+int capCreateCaptureWindowA(const char *title, int style, int x, int y, int width, short height,
+                            int parent, int id)
+{
+    struct capture_window *w = find_window(0);
+
+    if (w == NULL) {
+        fprintf(stderr, "avicap32: capCreateCaptureWindowA(\"%s\"): no room\n", title);
+        return 0;
+    }
+    w->hwnd = ++last_hwnd;
+    w->parent = parent;
+    w->width = width;
+    w->height = height;
+    w->driver = -1;
+    fprintf(stderr, "avicap32: capCreateCaptureWindowA(\"%s\", style 0x%x, %d,%d %dx%d, parent %d, id %d): hwnd %d\n",
+            title, style, x, y, width, height, parent, id, w->hwnd);
+    return w->hwnd;
+}
+
+int SendMessageA(int hwnd, int msg, int wParam, long lParam)
+{
+    struct capture_window *w = hwnd != 0 ? find_window(hwnd) : NULL;
+    char name[80];
+
+    if (w == NULL) {
+        fprintf(stderr, "user32: SendMessageA(hwnd %d, 0x%x): no such window\n", hwnd, msg);
+        return 0;
+    }
+    if (msg == WM_CAP_DRIVER_CONNECT) {
+        if (!driver_name(wParam, name, sizeof name)) {
+            fprintf(stderr, "user32: SendMessageA(hwnd %d, WM_CAP_DRIVER_CONNECT, %d): no driver\n", hwnd, wParam);
+            return 0;
+        }
+        w->driver = wParam;
+        fprintf(stderr, "user32: SendMessageA(hwnd %d, WM_CAP_DRIVER_CONNECT, %d): connected to \"%s\"\n",
+                hwnd, wParam, name);
+        return 1;
+    }
+    if (w->driver < 0) {
+        fprintf(stderr, "user32: SendMessageA(hwnd %d, 0x%x): no driver connected\n", hwnd, msg);
+        return 0;
+    }
+    switch (msg) {
+    case WM_CAP_DRIVER_DISCONNECT:
+        fprintf(stderr, "user32: SendMessageA(hwnd %d, WM_CAP_DRIVER_DISCONNECT): driver %d disconnected\n",
+                hwnd, w->driver);
+        w->driver = -1;
+        return 1;
+    case WM_CAP_SET_SCALE:
+        fprintf(stderr, "user32: SendMessageA(hwnd %d, WM_CAP_SET_SCALE, %d)\n", hwnd, wParam);
+        return 1;
+    case WM_CAP_SET_PREVIEWRATE:
+        fprintf(stderr, "user32: SendMessageA(hwnd %d, WM_CAP_SET_PREVIEWRATE, %d ms)\n", hwnd, wParam);
+        return 1;
+    case WM_CAP_SET_PREVIEW:
+        fprintf(stderr, "user32: SendMessageA(hwnd %d, WM_CAP_SET_PREVIEW, %d)\n", hwnd, wParam);
+        return 1;
+    }
+    fprintf(stderr, "user32: SendMessageA(hwnd %d, 0x%x): not taken\n", hwnd, msg);
+    return 0;
+}
+
+int SetWindowPos(int hwnd, int after, int x, int y, int cx, int cy, int flags)
+{
+    struct capture_window *w = hwnd != 0 ? find_window(hwnd) : NULL;
+
+    if (w == NULL) {
+        fprintf(stderr, "user32: SetWindowPos(hwnd %d): no such window\n", hwnd);
+        return 0;
+    }
+    w->width = cx;
+    w->height = cy;
+    fprintf(stderr, "user32: SetWindowPos(hwnd %d, flags 0x%x): sized to %dx%d in parent %d\n",
+            hwnd, flags, w->width, w->height, w->parent);
+    return 1;
+}
+
+int DestroyWindow(int hwnd)
+{
+    struct capture_window *w = hwnd != 0 ? find_window(hwnd) : NULL;
+
+    fprintf(stderr, "user32: DestroyWindow(hwnd %d)%s\n", hwnd, w == NULL ? ": no such window" : "");
+    if (w == NULL)
+        return 0;
+    w->hwnd = 0;
     return 1;
 }

@@ -1,4 +1,6 @@
 Imports System.Linq
+Imports System.Reflection
+Imports System.Windows.Forms
 Imports UsingWebcam
 Imports Xunit
 
@@ -13,12 +15,77 @@ Public Class Form1Tests
         Return form
     End Function
 
+    ' Chooses the list's entry at index and double-clicks the list.
+    Private Shared Sub DoubleClickCamera(ByVal form As Form1, ByVal index As Integer)
+        form.ListBox1.SelectedIndex = index
+        GetType(Control).GetMethod("OnDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form.ListBox1, {EventArgs.Empty})
+    End Sub
+
+    ' Sends a message to Form1's capture window, as Form1 does.
+    Private Shared Function SendToCaptureWindow(ByVal form As Form1, ByVal msg As Integer, ByVal wParam As Integer) As Integer
+        Dim hWnd = CInt(GetType(Form1).GetField("hWnd", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form))
+        Return Form1.SendMessage(hWnd, msg, wParam, 0)
+    End Function
+
+    ' True while the capture window stands and its driver is connected.
+    Private Shared Function IsPreviewing(ByVal form As Form1) As Boolean
+        Return SendToCaptureWindow(form, WM_CAP_SET_PREVIEW, -1) <> 0
+    End Function
+
+    Private Const WM_CAP_DRIVER_CONNECT As Integer = &H400 + 10
+    Private Const WM_CAP_SET_PREVIEW As Integer = &H400 + 50
+
     <Fact>
     Public Sub StartListsEveryCaptureDriverWithAllButtonsOff()
         Using form As Form1 = OpenForm("USB Camera;Laptop Camera")
             Assert.NotNull(form.BackgroundImage)
             Assert.Equal({"USB Camera", "Laptop Camera"}, form.ListBox1.Items.Cast(Of String)())
             Assert.False(form.Button1.Enabled OrElse form.Button2.Enabled OrElse form.Button3.Enabled OrElse form.Button4.Enabled)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DoubleClickPreviewsTheChosenCamera()
+        Using form As Form1 = OpenForm("USB Camera;Laptop Camera")
+            DoubleClickCamera(form, 1)
+            Assert.False(form.Label1.Visible)
+            Assert.True(IsPreviewing(form))
+            Assert.True(form.Button1.Enabled AndAlso form.Button2.Enabled)
+            Assert.False(form.Button4.Enabled)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PreviewWhoseDriverDoesNotConnectDestroysTheCaptureWindow()
+        Using form As Form1 = OpenForm("USB Camera")
+            Environment.SetEnvironmentVariable("AVICAP32_DRIVERS", Nothing) ' the camera is unplugged
+            DoubleClickCamera(form, 0)
+            Environment.SetEnvironmentVariable("AVICAP32_DRIVERS", "USB Camera")
+            ' A capture window that still stood would connect to the camera now.
+            Assert.Equal(0, SendToCaptureWindow(form, WM_CAP_DRIVER_CONNECT, 0))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub StopEndsThePreview()
+        Using form As Form1 = OpenForm("USB Camera")
+            DoubleClickCamera(form, 0)
+            form.Button1.PerformClick()
+            Assert.False(IsPreviewing(form))
+            Assert.True(form.Button4.Enabled)
+            Assert.False(form.Button1.Enabled)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ShowPreviewsTheChosenCameraAgain()
+        Using form As Form1 = OpenForm("USB Camera")
+            DoubleClickCamera(form, 0)
+            form.Button1.PerformClick()
+            form.Button4.PerformClick()
+            Assert.True(IsPreviewing(form))
+            Assert.False(form.Button4.Enabled)
+            Assert.True(form.Button1.Enabled)
         End Using
     End Sub
 
