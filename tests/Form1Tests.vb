@@ -1,3 +1,4 @@
+Imports System.IO
 Imports System.Linq
 Imports System.Reflection
 Imports System.Windows.Forms
@@ -32,6 +33,33 @@ Public Class Form1Tests
         Return SendToCaptureWindow(form, WM_CAP_SET_PREVIEW, -1) <> 0
     End Function
 
+    ' Answers the modal dialogs that the next clicks open, in turn, from a timer that ticks in their
+    ' message loop: clicks the button that an answer names, or types an answer that is a path as the
+    ' file name and clicks Save. A dialog left without an answer is closed and marks the timer's Tag.
+    Private Shared Function Answering(ByVal owner As Form, ByVal ParamArray answers() As String) As Timer
+        Dim pending As New Queue(Of String)(answers)
+        Dim timer As New Timer() With {.Interval = 100}
+        AddHandler timer.Tick,
+            Sub()
+                Dim dialog = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f IsNot owner AndAlso f.Visible)
+                If dialog Is Nothing Then Return
+                If pending.Count = 0 Then
+                    timer.Tag = "unanswered " & dialog.Text
+                    dialog.Close()
+                    Return
+                End If
+                Dim answer = pending.Dequeue()
+                If Path.IsPathRooted(answer) Then
+                    dialog.Controls.OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = answer
+                    answer = "Save"
+                End If
+                dialog.Controls.OfType(Of Button)().First(Function(b) b.Text = answer).PerformClick()
+            End Sub
+        timer.Start()
+        Return timer
+    End Function
+
+    Private Shared ReadOnly CaptureFile As String = Path.Combine(Path.GetTempPath(), "CAPTURE.AVI")
     Private Const WM_CAP_DRIVER_CONNECT As Integer = &H400 + 10
     Private Const WM_CAP_SET_PREVIEW As Integer = &H400 + 50
 
@@ -86,6 +114,45 @@ Public Class Form1Tests
             Assert.True(IsPreviewing(form))
             Assert.False(form.Button4.Enabled)
             Assert.True(form.Button1.Enabled)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RecordCapturesToTheCaptureFile()
+        File.Delete(CaptureFile)
+        Using form As Form1 = OpenForm("USB Camera")
+            DoubleClickCamera(form, 0)
+            form.Button2.PerformClick()
+            Assert.Equal("RIFF", Text.Encoding.ASCII.GetString(File.ReadAllBytes(CaptureFile), 0, 4))
+            Assert.True(form.Button3.Enabled)
+            Assert.False(form.Button2.Enabled)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SaveWithYesSavesTheRecordingUnderTheChosenName()
+        Dim saved = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".avi")
+        Using form As Form1 = OpenForm("USB Camera"), answers = Answering(form, "Yes", saved)
+            DoubleClickCamera(form, 0)
+            form.Button2.PerformClick()
+            form.Button3.PerformClick()
+            Assert.Equal(Nothing, answers.Tag)
+            Assert.Equal(File.ReadAllBytes(CaptureFile), File.ReadAllBytes(saved))
+            Assert.True(form.Button2.Enabled)
+            Assert.False(form.Button3.Enabled)
+        End Using
+        File.Delete(saved)
+    End Sub
+
+    <Fact>
+    Public Sub SaveWithNoAsksForNoFileName()
+        Using form As Form1 = OpenForm("USB Camera"), answers = Answering(form, "No")
+            DoubleClickCamera(form, 0)
+            form.Button2.PerformClick()
+            form.Button3.PerformClick()
+            Assert.Equal(Nothing, answers.Tag)
+            Assert.True(form.Button2.Enabled)
+            Assert.False(form.Button3.Enabled)
         End Using
     End Sub
 
