@@ -136,7 +136,7 @@ Public Class Form1Tests
             DoubleClickCamera(form, 0)
             form.Button2.PerformClick()
             form.Button3.PerformClick()
-            Assert.Equal(Nothing, answers.Tag)
+            Assert.Null(answers.Tag)
             Assert.Equal(File.ReadAllBytes(CaptureFile), File.ReadAllBytes(saved))
             Assert.True(form.Button2.Enabled)
             Assert.False(form.Button3.Enabled)
@@ -150,7 +150,7 @@ Public Class Form1Tests
             DoubleClickCamera(form, 0)
             form.Button2.PerformClick()
             form.Button3.PerformClick()
-            Assert.Equal(Nothing, answers.Tag)
+            Assert.Null(answers.Tag)
             Assert.True(form.Button2.Enabled)
             Assert.False(form.Button3.Enabled)
         End Using
