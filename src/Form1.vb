@@ -81,6 +81,8 @@ Public Partial Class Form1
 
     Private Sub ListBox1_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListBox1.DoubleClick
         Label1.Visible = False
+        ' A preview that still runs is stopped first, so that its window and driver are released.
+        If Button1.Enabled Then Call stopPreviewCamera()
         Call previewCamera(PictureBox1)
 
         Button1.Enabled = True
@@ -101,11 +103,12 @@ Public Partial Class Form1
     End Sub
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
-        Button3.Enabled = True
-        Button2.Enabled = False
         ' Starts capturing to the capture file; Button3 then copies that file with
-        ' WM_CAP_FILE_SAVEAS.
-        SendMessage(hWnd, WM_CAP_SEQUENCE, 0, 0)
+        ' WM_CAP_FILE_SAVEAS. A capture window that is gone records nothing, so Save stays off.
+        If SendMessage(hWnd, WM_CAP_SEQUENCE, 0, 0) Then
+            Button3.Enabled = True
+            Button2.Enabled = False
+        End If
     End Sub
 
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click

@@ -22,10 +22,13 @@ Public Class Form1Tests
         GetType(Control).GetMethod("OnDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form.ListBox1, {EventArgs.Empty})
     End Sub
 
+    Private Shared Function CaptureWindow(ByVal form As Form1) As Integer
+        Return CInt(GetType(Form1).GetField("hWnd", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form))
+    End Function
+
     ' Sends a message to Form1's capture window, as Form1 does.
     Private Shared Function SendToCaptureWindow(ByVal form As Form1, ByVal msg As Integer, ByVal wParam As Integer) As Integer
-        Dim hWnd = CInt(GetType(Form1).GetField("hWnd", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form))
-        Return Form1.SendMessage(hWnd, msg, wParam, 0)
+        Return Form1.SendMessage(CaptureWindow(form), msg, wParam, 0)
     End Function
 
     ' True while the capture window stands and its driver is connected.
@@ -80,6 +83,12 @@ Public Class Form1Tests
             Assert.True(IsPreviewing(form))
             Assert.True(form.Button1.Enabled AndAlso form.Button2.Enabled)
             Assert.False(form.Button4.Enabled)
+
+            ' Double-clicking another camera while the preview runs releases the first one's window.
+            Dim first = CaptureWindow(form)
+            DoubleClickCamera(form, 0)
+            Assert.Equal(0, Form1.SendMessage(first, WM_CAP_SET_PREVIEW, -1, 0))
+            Assert.True(IsPreviewing(form))
         End Using
     End Sub
 
