@@ -22,6 +22,7 @@ Public Class Form1Tests
         GetType(Control).GetMethod("OnDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form.ListBox1, {EventArgs.Empty})
     End Sub
 
+    ' The handle of Form1's capture window.
     Private Shared Function CaptureWindow(ByVal form As Form1) As Integer
         Return CInt(GetType(Form1).GetField("hWnd", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form))
     End Function
