@@ -32,13 +32,11 @@ Public Partial Class Form1
         Dim Name As String = Space(80)
         Dim version As String = Space(80)
         Dim i As Integer = 0
-        Dim ok As Boolean
 
         Do While i <= 9
             ' Each call fills the 80-character buffers passed in; Trim strips their space padding.
             ' Only driver indexes 0 to 9 are queried.
-            ok = capGetDriverDescriptionA(i, Name, 80, version, 80)
-            If ok Then ListBox1.Items.Add(Name.Trim())
+            If capGetDriverDescriptionA(i, Name, 80, version, 80) Then ListBox1.Items.Add(Name.Trim())
             i = i + 1
         Loop
     End Sub
