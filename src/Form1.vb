@@ -44,7 +44,7 @@ Public Partial Class Form1
     Private Sub previewCamera(ByVal pbCtrl As PictureBox)
         ' The window starts at zero size as a child of the picture box; SetWindowPos gives it the
         ' box's size once the driver connects.
-        hWnd = capCreateCaptureWindowA(CStr(CamSource), WS_VISIBLE Or WS_CHILD, 0, 0, 0, 0, pbCtrl.Handle.ToInt32(), 0)
+        hWnd = capCreateCaptureWindowA(CamSource, WS_VISIBLE Or WS_CHILD, 0, 0, 0, 0, pbCtrl.Handle.ToInt32(), 0)
         ' If the connect fails, the capture window is destroyed, so preview controls must not
         ' assume hWnd is live.
         If SendMessage(hWnd, WM_CAP_DRIVER_CONNECT, CamSource, 0) Then
