@@ -5,7 +5,7 @@ Imports System.Windows.Forms
 Imports UsingWebcam
 Imports Xunit
 
-' The jobs of Form1, through the window as the program joins it. The stand-in in stubs/ answers
+' Tests of Form1, driven through its own controls and events. The stand-in in stubs/ answers
 ' for avicap32.dll and user32; its capture drivers are the names in AVICAP32_DRIVERS.
 Public Class Form1Tests
 
